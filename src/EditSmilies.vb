@@ -69,7 +69,7 @@ Public Class EditSmilies
 
             ' Any download or decode failure adds error.bmp instead, so every item still gets one
             ' image. That file must exist in the startup folder.
-            ImageList1.Images.Add(Image.FromFile(Application.StartupPath & "\error.bmp"))
+            ImageList1.Images.Add(Image.FromFile(Application.StartupPath & "/error.bmp"))
 
         End Try
 

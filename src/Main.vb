@@ -57,7 +57,7 @@ Partial Public Class Main
 
         'Add any initialization after the InitializeComponent() call
         Dim test As New About(Me)
-        If test.LinkLabel1.Text <> "Cydenia" Then End
+        If test.LinkLabel1.Text <> "DevAuthor" Then End
         test.Dispose()
 
     End Sub
@@ -215,6 +215,27 @@ Partial Public Class Main
             End If
 
         End Try
+
+    End Sub
+
+    Public Sub SaveStuff()
+
+        'put everything the next run needs into one structure and write it to save.dat
+        Dim Save As SaveSettings
+        With Save
+            .VB = VBForums
+            .CG = CGForums
+            .VBm = VBMembers
+            .CGm = CGMembers
+            .Smilies = Smilies
+            .SmilieNames = SmilieNames
+            .VBDefault = DefaultVB.Checked
+            .SmartCode = SmartCode
+            .FormMaximised = Me.WindowState = FormWindowState.Maximized
+            .FormPosition = New Drawing.Rectangle(Me.Location, Me.Size)
+        End With
+
+        FileRAM.SaveObject("save.dat", Save)
 
     End Sub
 
