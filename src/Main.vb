@@ -93,6 +93,9 @@ Partial Public Class Main
             SmartCode = Save.SmartCode
             menuSmart.Checked = SmartCode
 
+            'setup toolstrip
+            SetupMenu()
+
             'maximise window
             If Save.FormMaximised Then
                 Me.WindowState = FormWindowState.Maximized
@@ -100,9 +103,6 @@ Partial Public Class Main
                 Me.Location = Save.FormPosition.Location
                 Me.Size = Save.FormPosition.Size
             End If
-
-            'setup toolstrip
-            SetupMenu()
 
             'check memberlist date diff
             Dim DateTestVB As TimeSpan = Now.Subtract(VBMembers.DateUpdated)
