@@ -82,7 +82,7 @@ Partial Public Class Main
 
             'load all the data saved from last run. if it registers as not existing, this is the first time the
             'program has run. (or the user has deleted it) so download it riught now!
-            Dim Save As SaveSettings = CType(FileRAM.OpenObject("save.dat"), SaveSettings)
+            Dim Save As SaveSettings = DirectCast(FileRAM.OpenObject("save.dat"), SaveSettings)
 
             VBForums = Save.VB
             CGForums = Save.CG
@@ -93,9 +93,6 @@ Partial Public Class Main
             SmartCode = Save.SmartCode
             menuSmart.Checked = SmartCode
 
-            'setup toolstrip
-            SetupMenu()
-
             'maximise window
             If Save.FormMaximised Then
                 Me.WindowState = FormWindowState.Maximized
@@ -103,6 +100,9 @@ Partial Public Class Main
                 Me.Location = Save.FormPosition.Location
                 Me.Size = Save.FormPosition.Size
             End If
+
+            'setup toolstrip
+            SetupMenu()
 
             'check memberlist date diff
             Dim DateTestVB As TimeSpan = Now.Subtract(VBMembers.DateUpdated)

@@ -11,6 +11,7 @@ Public Module Ui
     ''' <summary>Caption and text of each message box, as "caption|text".</summary>
     Public Seen As New List(Of String)
     Private WithEvents Clicker As New Timer With {.Interval = 50}
+    Private FirstSave As Byte()
 
     Public ReadOnly SaveDat As String = Path.Combine(Application.StartupPath, "save.dat")
 
@@ -47,7 +48,7 @@ Public Module Ui
 
     ''' <summary>Runs the message loop until the browser has finished the page it is on.</summary>
     Public Sub Settle(ByVal m As Main)
-        Pump(Function() m.IE.ReadyState = WebBrowserReadyState.Complete AndAlso Not m.IE.IsBusy)
+        Pump(Function() Not m.IE.IsBusy)
     End Sub
 
     ''' <summary>Starts the program as My.MyApplication does, answering its message boxes.</summary>
@@ -55,13 +56,41 @@ Public Module Ui
         Seen.Clear()
         Answers.Clear()
         Answer(buttons)
-        Dim app As New My.MyApplication
-        Call Invoke(app, "OnCreateMainForm")
+        ' HKCR\http\shell, as on any Windows, with another browser as the default.
+        Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("http\shell").SetValue("", "open")
+        Dim app As New Global.VBForumWrapper.My.MyApplication
+        Invoke(app, "OnCreateMainForm")
         Dim m As Main = CType(app.GetType().GetProperty("MainForm", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(app), Main)
         m.Show()
         Settle(m)
         Return m
     End Function
+
+    ''' <summary>Starts the program with no save.dat and lets its first run download everything.</summary>
+    Public Function FirstRun() As Main
+        File.Delete(SaveDat)
+        Dim m As Main = Start("OK", "OK", "No")
+        FirstSave = File.ReadAllBytes(SaveDat)
+        Return m
+    End Function
+
+    ''' <summary>Starts the program again from the save.dat of a first run.</summary>
+    Public Function Later(ByVal ParamArray buttons() As String) As Main
+        Saved()
+        Return Start(buttons)
+    End Function
+
+    ''' <summary>Puts the save.dat of a first run in place.</summary>
+    Public Sub Saved()
+        If FirstSave Is Nothing Then Finish(FirstRun())
+        File.WriteAllBytes(SaveDat, FirstSave)
+    End Sub
+
+    ''' <summary>Loads a page in the window's browser and waits for it.</summary>
+    Public Sub Go(ByVal m As Main, ByVal url As String)
+        m.IE.Navigate(url)
+        Settle(m)
+    End Sub
 
     ''' <summary>Closes the window, answering the exit question.</summary>
     Public Sub Finish(ByVal m As Main, Optional ByVal button As String = "Yes")
@@ -70,9 +99,25 @@ Public Module Ui
         Pump(Function() Answers.Count = 0)
     End Sub
 
+    ''' <summary>Starts the program in a process of its own, as a shell would, with its output read.</summary>
+    Public Function Child(ByVal args As String) As Process
+        Dim exe As String = """" & Path.Combine(Application.StartupPath, "VBForumWrapper.exe") & """ "
+        Return Process.Start(New ProcessStartInfo("mono", exe & args) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+    End Function
+
+    ''' <summary>Clicks the button of another process's window on the X display.</summary>
+    Public Sub Click(ByVal button As String)
+        Dim x As Process = Process.Start(New ProcessStartInfo("xdotool", "search --sync --name ""^" & button & "$"" mousemove --window %1 5 5 click 1") With {.UseShellExecute = False})
+        Assert.That(x.WaitForExit(30000))
+    End Sub
+
     Public Function Field(ByVal o As Object, ByVal name As String) As Object
         Return o.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).GetValue(o)
     End Function
+
+    Public Sub SetField(ByVal o As Object, ByVal name As String, ByVal value As Object)
+        o.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).SetValue(o, value)
+    End Sub
 
     Public Function Invoke(ByVal o As Object, ByVal name As String, ByVal ParamArray args() As Object) As Object
         Return o.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(o, args)
