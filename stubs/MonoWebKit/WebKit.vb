@@ -134,28 +134,33 @@ Namespace Mono.WebKit
             Start(url, 0)
         End Sub
 
-        ' With no page behind or ahead, IE's GoBack and GoForward fail, as these do.
+        ' With no page behind or ahead, IE's GoBack and GoForward fail, as these do, and the page stays.
         Public Function Back() As Boolean
-            If behind.Count = 0 Then Throw New InvalidOperationException("No page to go back to")
+            If behind.Count = 0 Then KeepPage() : Throw New InvalidOperationException("No page to go back to")
             Start(behind.Peek(), 1)
             Return True
         End Function
 
         Public Function Forward() As Boolean
-            If ahead.Count = 0 Then Throw New InvalidOperationException("No page to go forward to")
+            If ahead.Count = 0 Then KeepPage() : Throw New InvalidOperationException("No page to go forward to")
             Start(ahead.Peek(), 2)
             Return True
         End Function
 
         Public Sub Reload(opt As ReloadOption)
             ' Mono's Control.OnEnabledChanged calls Refresh, which reloads a WebBrowser, whenever a
-            ' message box opens or closes; IE only repaints then. So that call loads nothing: a load
-            ' under way goes on, or else the control gets back the page it dropped.
+            ' message box opens or closes; IE only repaints then. So that call loads nothing.
             If New Diagnostics.StackTrace().GetFrames().Any(Function(f) f.GetMethod().Name = "OnEnabledChanged") Then
-                If Not loading Then GetType(System.Windows.Forms.WebBrowserBase).GetField("documentReady", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(ui, True)
+                KeepPage()
             ElseIf mUrl IsNot Nothing Then
                 Start(mUrl, 3)
             End If
+        End Sub
+
+        ' Mono's control drops its document before it calls the engine. Where IE keeps the page, the
+        ' control gets it back, unless a load under way will bring the next one.
+        Private Sub KeepPage()
+            If Not loading Then GetType(System.Windows.Forms.WebBrowserBase).GetField("documentReady", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(ui, True)
         End Sub
 
         Public Sub [Stop]()
