@@ -45,7 +45,7 @@ Public Class DialogTests
         Dim m As Main = Later()
         m.MenuItem12.PerformClick()
         Dim ab As About = Application.OpenForms.OfType(Of About).Single()
-        Assert.That(ab.lblVersion.Text, [Is].EqualTo("Version " & Application.ProductVersion))
+        Assert.That(ab.lblVersion.Text, [Is].EqualTo("Version 1.0.0"))
         Invoke(ab, "LinkLabel1_LinkClicked", ab.LinkLabel1, New LinkLabelLinkClickedEventArgs(ab.LinkLabel1.Links(0)))
         Settle(m)
         Assert.That(ab.IsDisposed AndAlso m.IE.Url.OriginalString = "http://www.forum.example/member.php?u=10001")

@@ -25,12 +25,14 @@ Public Module Ui
 
     Private Sub Clicker_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Clicker.Tick
         For Each f As Form In Application.OpenForms
-            If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
+            If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible AndAlso f.Tag Is Nothing Then
+                f.Tag = "answered"
                 Seen.Add(f.Text & "|" & CStr(Field(f, "msgbox_text")))
                 ' A box nobody expected gets its first button, and the test sees it in Seen.
                 Dim press As String = If(Answers.Count > 0, Answers.Dequeue(), f.Controls(0).Text)
                 For Each c As Control In f.Controls
-                    If c.Text = press Then CType(c, Button).PerformClick() : Return
+                    ' Pressed after this tick, so that a box the press opens gets its answer too.
+                    If c.Text = press Then f.BeginInvoke(New MethodInvoker(AddressOf CType(c, Button).PerformClick)) : Return
                 Next
             End If
         Next
@@ -107,7 +109,7 @@ Public Module Ui
 
     ''' <summary>Clicks the button of another process's window on the X display.</summary>
     Public Sub Click(ByVal button As String)
-        Dim x As Process = Process.Start(New ProcessStartInfo("xdotool", "search --sync --name ""^" & button & "$"" mousemove --window %1 5 5 click 1") With {.UseShellExecute = False})
+        Dim x As Process = Process.Start(New ProcessStartInfo("xdotool", "search --sync --name ""^" & button & "$"" sleep 1 mousemove --window %1 5 5 click 1") With {.UseShellExecute = False})
         Assert.That(x.WaitForExit(30000))
     End Sub
 
