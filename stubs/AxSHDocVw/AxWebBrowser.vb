@@ -10,18 +10,15 @@ Public Class AxWebBrowser
 
     Public Event ProgressChange(ByVal sender As Object, ByVal e As DWebBrowserEvents2_ProgressChangeEvent)
 
-    Private Client As Net.WebClient
-
     Public Property OcxState As AxHost.State
 
     Public Sub Navigate(ByVal URL As String)
-        Client = New Net.WebClient
-        Dim page As Byte() = Client.DownloadData(URL)
+        Dim page As Byte() = New Net.WebClient().DownloadData(URL)
         RaiseEvent ProgressChange(Me, New DWebBrowserEvents2_ProgressChangeEvent(page.Length, page.Length))
     End Sub
 
+    ' The page has come in whole before ProgressChange is raised: nothing is left to stop.
     Public Sub [Stop]()
-        Client.CancelAsync()
     End Sub
 
     Public Sub BeginInit() Implements ISupportInitialize.BeginInit
