@@ -114,8 +114,9 @@ Module ForumServer
                     ' Like the forum software: a request without the session cookie gets a new session hash.
                     Hash = If(hd.ContainsKey("cookie") AndAlso hd("cookie").Contains("bbsessionhash="), Nothing, Guid.NewGuid().ToString("N"))
                     Dim data = Handle(body)
+                    ' One request a connection: through a proxy, Mono's client reads Proxy-Connection for that.
                     Dim h = "HTTP/1.1 " & Status & If(Status = 200, " OK", If(Status = 302, " Found", " Not Found")) & vbCrLf &
-                        "Content-Type: " & Mime & vbCrLf & "Content-Length: " & data.Length & vbCrLf & "Connection: close" & vbCrLf
+                        "Content-Type: " & Mime & vbCrLf & "Content-Length: " & data.Length & vbCrLf & "Connection: close" & vbCrLf & "Proxy-Connection: close" & vbCrLf
                     If Location IsNot Nothing Then h &= "Location: " & Location & vbCrLf
                     If Hash IsNot Nothing AndAlso Status = 200 AndAlso Mime.StartsWith("text") Then h &= "Set-Cookie: bbsessionhash=" & Hash & "; path=/" & vbCrLf
                     Send(ns, h & vbCrLf)
