@@ -21,6 +21,7 @@ Public Class StartTests
         Dim ratings() As Integer = CType(Field(vb, "UserRating"), Integer())
         Assert.That(CType(Field(vb, "UserName"), String()).Take(2), [Is].EqualTo({"noisypointer", "wildheron"}))
         Assert.That(ratings.Take(90), [Is].Ordered.Descending.And.All.GreaterThan(0))
+        Assert.That(CType(Field(vb, "UserID"), Integer())(0) = 82140 AndAlso ratings(0) = 8106)
         Assert.That(CType(Field(Field(m, "CGMembers"), "UserID"), Integer())(89), [Is].Not.EqualTo(0))
         Assert.That(m.menuSmart.Checked AndAlso File.Exists(SaveDat))
         Assert.That(m.IE.Url.OriginalString, [Is].EqualTo("http://vbforums.com/"))
