@@ -3,8 +3,6 @@ Imports System.IO
 ''' <summary>J6, J7, J17 and J20: browsing, print, Refresh 2 and exit, through the window's own controls.</summary>
 Public Class BrowseTests
 
-    Const Thread As String = "http://vbforums.com/showthread.php?t=405872"
-
     <Test()> Public Sub J06_AddressBarTitleAndHistory()
         Dim m As Main = Later()
         m.txtAddress.Text = Thread

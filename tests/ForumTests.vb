@@ -1,8 +1,6 @@
 ''' <summary>J8 to J14 and J16: what the program does with the forums' pages, against the forum stand-in.</summary>
 Public Class ForumTests
 
-    Const Thread As String = "http://vbforums.com/showthread.php?t=405872"
-
     Private Shared Function Items(ByVal menu As MenuItem) As IEnumerable(Of MenuItem)
         Return menu.MenuItems.Cast(Of MenuItem)()
     End Function

@@ -13,6 +13,9 @@ Public Module Ui
     Private WithEvents Clicker As New Timer With {.Interval = 50}
     Private FirstSave As Byte()
 
+    ''' <summary>A VBForums thread of the forum stand-in, with code in its posts.</summary>
+    Public Const Thread As String = "http://vbforums.com/showthread.php?t=405872"
+
     Public ReadOnly SaveDat As String = Path.Combine(Application.StartupPath, "save.dat")
 
     ''' <summary>The buttons to press, in order, on the message boxes to come.</summary>
