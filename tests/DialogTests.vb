@@ -34,7 +34,7 @@ Public Class DialogTests
         ' Mono's ExecCommand throws where IE would paste; what the program put on the clipboard for it:
         Assert.Throws(Of NotImplementedException)(Sub() m.PasteCodeToolStripMenuItem.PerformClick())
         Assert.That(Clipboard.GetText(), [Is].EqualTo("[code]" & vbCrLf & "[COLOR=#0000FF]Dim[/COLOR] s [COLOR=#0000FF]As[/COLOR] [COLOR=#0000FF]String[/COLOR] = [COLOR=#bb0000]""x""[/COLOR] [COLOR=#00AA00]' note[/COLOR]" & vbCrLf & vbCrLf & "[/code]"))
-        Go(m, "http://vbforums.com/showthread.php?t=405872")
+        Go(m, Thread)
         Assert.That(m.IE.IsWebBrowserContextMenuEnabled, [Is].False)
         m.ReturnNormalMenuToolStripMenuItem.PerformClick()
         Assert.That(m.IE.IsWebBrowserContextMenuEnabled)

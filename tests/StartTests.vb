@@ -78,7 +78,7 @@ Public Class StartTests
         Saved()
         Dim temp As String = Path.Combine(Application.StartupPath, "temp.txt")
         File.Delete(temp)
-        Dim p As Process = Child("http://vbforums.com/showthread.php?t=405872")
+        Dim p As Process = Child(Thread)
         Pump(Function() File.Exists(temp) AndAlso File.ReadAllText(temp).Contains("Split a comma separated line"), 60)
         Assert.That(p.HasExited, [Is].False)
         p.Kill()
