@@ -83,7 +83,6 @@ Namespace Mono.WebKit
             Return True
         End Function
 
-        Public ReadOnly Property Initialized As Boolean = True
         Public Property Title As String = ""
 
         Public ReadOnly Property Document As Object
