@@ -111,14 +111,19 @@ Module ForumServer
                 If url.StartsWith("/") Then url = "http://" & If(hd.ContainsKey("host"), hd("host"), "localhost") & url
                 SyncLock Lck
                     Method = rl(0) : U = New Uri(url) : Status = 200 : Site = 0 : Mime = "text/html; charset=ISO-8859-1" : Location = Nothing
-                    ' Like the forum software: a request without the session cookie gets a new session hash.
-                    Hash = If(hd.ContainsKey("cookie") AndAlso hd("cookie").Contains("bbsessionhash="), Nothing, Guid.NewGuid().ToString("N"))
+                    ' Like the forum software: a request without the session cookie gets a new session hash,
+                    ' and one with no cookie of the forum gets links that carry it.
+                    Dim ck = If(hd.ContainsKey("cookie"), hd("cookie"), "")
+                    Hash = If(ck.Contains("bbsessionhash="), Nothing, Guid.NewGuid().ToString("N"))
+                    Bare = Not ck.Contains("bbsessionhash=") AndAlso Not ck.Contains("bblastvisit=")
                     Dim data = Handle(body)
                     ' One request a connection: through a proxy, Mono's client reads Proxy-Connection for that.
                     Dim h = "HTTP/1.1 " & Status & If(Status = 200, " OK", If(Status = 302, " Found", " Not Found")) & vbCrLf &
                         "Content-Type: " & Mime & vbCrLf & "Content-Length: " & data.Length & vbCrLf & "Connection: close" & vbCrLf & "Proxy-Connection: close" & vbCrLf
                     If Location IsNot Nothing Then h &= "Location: " & Location & vbCrLf
-                    If Hash IsNot Nothing AndAlso Status = 200 AndAlso Mime.StartsWith("text") Then h &= "Set-Cookie: bbsessionhash=" & Hash & "; path=/" & vbCrLf
+                    ' The session cookie, and the last-visit cookie that lasts a year.
+                    If Hash IsNot Nothing AndAlso Status = 200 AndAlso Mime.StartsWith("text") Then h &= "Set-Cookie: bbsessionhash=" & Hash & "; path=/" & vbCrLf &
+                        "Set-Cookie: bblastvisit=" & DateTimeOffset.UtcNow.ToUnixTimeSeconds() & "; expires=" & Date.UtcNow.AddYears(1).ToString("r") & "; path=/" & vbCrLf
                     Send(ns, h & vbCrLf)
                     ns.Write(data, 0, data.Length)
                     Console.WriteLine(Method & " " & url & " " & Status)
@@ -183,7 +188,7 @@ Module ForumServer
     End Function
 
     ' The request being answered; requests are answered one at a time (under Lck).
-    Dim Method, Mime, Location, Hash, Base As String, U As Uri, Status, Site As Integer, Q As Dictionary(Of String, String)
+    Dim Method, Mime, Location, Hash, Base As String, U As Uri, Status, Site As Integer, Q As Dictionary(Of String, String), Bare As Boolean
 
     Function A(k As String) As String
         Return If(Q.ContainsKey(k), Q(k), "")
@@ -207,9 +212,9 @@ Module ForumServer
         Return New Byte() {}
     End Function
 
-    ' Without the session cookie, forum links carry the session hash.
+    ' Without a cookie of the forum, forum links carry the session hash.
     Function FD(rest As String) As String
-        Return "forumdisplay.php?" & If(Hash Is Nothing, "", "s=" & Hash & "&amp;") & rest
+        Return "forumdisplay.php?" & If(Bare, "s=" & Hash & "&amp;", "") & rest
     End Function
 
     Function Handle(body As String) As Byte()

@@ -37,8 +37,11 @@ Namespace Mono.WebKit
             End Function
         End Class
 
-        ' Shared as IE shares its cookies among all the browsers of a process.
+        ' Shared as IE shares its cookies among all the browsers of a process. Those with an expiry
+        ' date are kept across runs in one file beside the program, as IE keeps its cookie files.
         Private Shared ReadOnly Jar As New CookieContainer
+        Private Shared ReadOnly Kept As New Dictionary(Of String, Cookie)
+        Private Shared ReadOnly CookieFile As String = IO.Path.Combine(System.Windows.Forms.Application.StartupPath, "cookies.txt")
         ' Comments and script text stay as they are; other tag names come back upper-cased, as IE.
         Private Shared ReadOnly Tags As New Regex("<!--[\s\S]*?-->|<(/?)([a-z]\w*)((?<=<script)[^>]*>[\s\S]*?(?=</script))?", RegexOptions.IgnoreCase)
 
@@ -48,6 +51,25 @@ Namespace Mono.WebKit
         Private loading As Boolean ' whether load n is under way
         Private mUrl, mBody As String
         Private ReadOnly behind As New Stack(Of String), ahead As New Stack(Of String) ' history
+
+        Shared Sub New()
+            If IO.File.Exists(CookieFile) Then Keep(IO.File.ReadAllLines(CookieFile).Select(Function(l) l.Split(ControlChars.Tab)).Select(
+                Function(a) New Cookie(a(2), a(3), a(1), a(0)) With {.Expires = New Date(CLng(a(4)), DateTimeKind.Utc)}))
+        End Sub
+
+        ' Adds the lasting ones of these cookies to the jar and the file; an expired one leaves both.
+        Private Shared Sub Keep(cs As IEnumerable(Of Cookie))
+            SyncLock Kept
+                For Each c In cs.Where(Function(x) x.Expires <> Date.MinValue)
+                    Jar.Add(c)
+                    Kept(c.Domain & c.Path & ControlChars.Tab & c.Name) = c
+                Next
+                For Each k In Kept.Where(Function(x) x.Value.Expired).ToList()
+                    Kept.Remove(k.Key)
+                Next
+                IO.File.WriteAllLines(CookieFile, Kept.Values.Select(Function(c) String.Join(ControlChars.Tab, c.Domain, c.Path, c.Name, c.Value, c.Expires.ToUniversalTime().Ticks)))
+            End SyncLock
+        End Sub
 
         Sub New()
             ' A proxy of the interface, not of the context-bound class: for that class Mono calls the
@@ -205,6 +227,7 @@ Namespace Mono.WebKit
                 Catch e As WebException When e.Response IsNot Nothing
                     rs = e.Response ' an error page is still a page
                 End Try
+                Keep(rs.Cookies.Cast(Of Cookie)())
                 url = rs.ResponseUri.AbsoluteUri
                 Dim cs As String = rs.CharacterSet ' the page's charset; with none, Latin-1 as IE
                 Using r As New IO.StreamReader(rs.GetResponseStream(), Text.Encoding.GetEncoding(If(cs = "", "ISO-8859-1", cs)))
