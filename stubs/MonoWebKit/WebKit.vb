@@ -53,15 +53,22 @@ Namespace Mono.WebKit
         Private ReadOnly behind As New Stack(Of String), ahead As New Stack(Of String) ' history
 
         Shared Sub New()
-            If IO.File.Exists(CookieFile) Then Keep(IO.File.ReadAllLines(CookieFile).Select(Function(l) l.Split(ControlChars.Tab)).Select(
-                Function(a) New Cookie(a(2), a(3), a(1), a(0)) With {.Expires = New Date(CLng(a(4)), DateTimeKind.Utc)}))
+            If Not IO.File.Exists(CookieFile) Then Return
+            Dim saved As Cookie() = IO.File.ReadAllLines(CookieFile).Select(Function(l) l.Split(ControlChars.Tab)).Select(
+                Function(a) New Cookie(a(2), a(3), a(1), a(0)) With {.Expires = New Date(CLng(a(4)), DateTimeKind.Utc)}).ToArray()
+            For Each c In saved
+                Jar.Add(c) ' the jar skips an expired one
+            Next
+            Keep(saved)
         End Sub
 
-        ' Adds the lasting ones of these cookies to the jar and the file; an expired one leaves both.
+        ' Writes the file anew when any of these cookies (already in the jar) has an expiry date; an
+        ' expired one leaves it.
         Private Shared Sub Keep(cs As IEnumerable(Of Cookie))
+            Dim lasting As Cookie() = cs.Where(Function(x) x.Expires <> Date.MinValue).ToArray()
+            If lasting.Length = 0 Then Return
             SyncLock Kept
-                For Each c In cs.Where(Function(x) x.Expires <> Date.MinValue)
-                    Jar.Add(c)
+                For Each c In lasting
                     Kept(c.Domain & c.Path & ControlChars.Tab & c.Name) = c
                 Next
                 For Each k In Kept.Where(Function(x) x.Value.Expired).ToList()
