@@ -72,6 +72,7 @@ Public Class EditSmilies
             ImageList1.Images.Add(Image.FromFile(Application.StartupPath & "/error.bmp"))
 
         End Try
+        client.Dispose()
 
         ' The image index is the count before adding, which is the image just added.
         ListSmiles.Items.Add(name, ListSmiles.Items.Count)
@@ -112,6 +113,10 @@ Public Class EditSmilies
             Mr.Smilies.RemoveAt(ListSmiles.SelectedIndices.Item(0))
             Mr.SmilieNames.RemoveAt(ListSmiles.SelectedIndices.Item(0))
             ImageList1.Images.RemoveAt(ListSmiles.SelectedIndices.Item(0))
+            ' The items after it move up one image, as their images did.
+            For i As Integer = ListSmiles.SelectedIndices.Item(0) + 1 To ListSmiles.Items.Count - 1
+                ListSmiles.Items(i).ImageIndex = i - 1
+            Next
             ' The list item goes last because SelectedIndices is read from it; removing it first
             ' would clear the selection.
             ListSmiles.Items.RemoveAt(ListSmiles.SelectedIndices.Item(0))

@@ -19,11 +19,12 @@ Public Module FileRAM
         ' Returns Nothing when the file is missing, so callers must handle Nothing.
         If IO.File.Exists(Application.StartupPath & "\" & filename) = True Then
 
-            Dim fs As New IO.FileStream(Application.StartupPath & "\" & filename, IO.FileMode.OpenOrCreate)
-            Dim bf As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+            ' The file is closed even when it cannot be read.
+            Using fs As New IO.FileStream(Application.StartupPath & "\" & filename, IO.FileMode.OpenOrCreate)
+                Dim bf As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
 
-            OpenObject = bf.Deserialize(fs)
-            fs.Close()
+                OpenObject = bf.Deserialize(fs)
+            End Using
 
         Else
 

@@ -39,8 +39,8 @@ Public Class ForumModder
 
             e.Cancel = True
             ' The URL must arrive as one command-line argument, so spaces and quotes are encoded
-            ' first.
-            Shell(Application.ExecutablePath & " " & EncodeUrlArgument(str))
+            ' first. The program's path is quoted, as it may hold spaces.
+            Shell("""" & Application.ExecutablePath & """ " & EncodeUrlArgument(str))
 
         End If
 

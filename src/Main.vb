@@ -75,14 +75,16 @@ Partial Public Class Main
         Me.Visible = True
         IE.CreateControl()
 
-        ' Any exception in this block, not only a missing or unreadable save.dat, falls into the
-        ' first-run path and downloads everything again.
+        ' A missing or unreadable save.dat falls into the first-run path, which downloads everything
+        ' again. An exception once it is read is shown, and the saved settings are kept.
+        Dim Loaded As Boolean = False
         Try
             'I tried to maje this somewhat 'modular', but no promises :)
 
             'load all the data saved from last run. if it registers as not existing, this is the first time the
             'program has run. (or the user has deleted it) so download it riught now!
             Dim Save As SaveSettings = DirectCast(FileRAM.OpenObject("save.dat"), SaveSettings)
+            Loaded = True
 
             VBForums = Save.VB
             CGForums = Save.CG
@@ -169,6 +171,10 @@ Partial Public Class Main
                 End If
 
             End If
+
+        Catch When Loaded
+
+            MessageBox.Show(Err.Description)
 
         Catch
 
@@ -257,8 +263,8 @@ Partial Public Class Main
 
                 key.SetValue("", "openVBFW")
                 ' Registry key names ignore case, so "OpenVBFW" matches the "openVBFW" verb set
-                ' above.
-                key.CreateSubKey("OpenVBFW").CreateSubKey("command").SetValue("", Application.ExecutablePath & " %1")
+                ' above. The program's path is quoted, as it may hold spaces.
+                key.CreateSubKey("OpenVBFW").CreateSubKey("command").SetValue("", """" & Application.ExecutablePath & """ %1")
 
             End If
         End If
@@ -416,11 +422,11 @@ Partial Public Class Main
             ' get reputation from page
             Application.DoEvents()
 
-            ' DocComplete clears this flag only for pages it mods, and IE_Navigated sets it again.
+            ' DocComplete clears this flag once the page is complete, and IE_Navigated sets it again.
             ' The DoEvents loop keeps messages pumping so those events can fire.
             wait4page = True
             IE.Navigate(url & "/memberlist.php?&order=DESC&sort=reputation&page=" & Index)
-            Do While wait4page : Application.DoEvents() : Loop
+            Do While wait4page : Application.DoEvents() : System.Threading.Thread.Sleep(5) : Loop
 
             Application.DoEvents()
 
@@ -497,11 +503,11 @@ Partial Public Class Main
         Dim dataimage As Byte()
 
         'download
-        Dim client As New System.Net.WebClient
-        dataimage = client.DownloadData(url)
+        Using client As New System.Net.WebClient
+            dataimage = client.DownloadData(url)
+        End Using
         Dim html As String = System.Text.Encoding.ASCII.GetString(dataimage)
         Array.Clear(dataimage, 0, dataimage.Length)
-        client.Dispose()
 
         'parse strings
         Dim StartIndex, Index As Integer
@@ -512,8 +518,9 @@ Partial Public Class Main
 
         Do
             ' "forumdisplay.php?" is 17 characters. The ID follows the next ";f=" and ends at a
-            ' quote.
-            StartIndex = html.IndexOf(";f=", html.IndexOf("forumdisplay.php?", StartIndex) + 17)
+            ' quote. With no forumdisplay.php? link left, the list is done.
+            StartIndex = html.IndexOf("forumdisplay.php?", StartIndex)
+            If StartIndex > -1 Then StartIndex = html.IndexOf(";f=", StartIndex + 17)
             If StartIndex > -1 Then
 
                 Dim forum As New ForumDetails
@@ -582,7 +589,8 @@ Partial Public Class Main
     Private Sub IE_ProgressChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.WebBrowserProgressChangedEventArgs) Handles IE.ProgressChanged
 
         PBar.Maximum = CInt(e.MaximumProgress)
-        PBar.Value = CInt(e.CurrentProgress)
+        ' Progress -1 means the load is done, which fills the bar.
+        PBar.Value = CInt(If(e.CurrentProgress < 0, e.MaximumProgress, e.CurrentProgress))
 
         ' Maximum 0 means no load in progress, so the bar is hidden.
         PBar.Visible = PBar.Maximum > 0
@@ -686,7 +694,7 @@ Partial Public Class Main
                     Dim FinalIndex As Integer = output.IndexOf(Chr(13) & Chr(10), Index)
                     If FinalIndex > -1 Then
                         colorTextGreen = True
-                        output = output.Substring(0, Index) & (CheckPostMode("<FONT COLOR=#00AA00>", postmode)) & StripFonts(output.Substring(Index, FinalIndex - Index)) & _
+                        output = output.Substring(0, Index) & (CheckPostMode("<FONT COLOR=#00AA00>", postmode)) & StripFonts(output.Substring(Index, FinalIndex - Index), postmode) & _
                            (CheckPostMode("</FONT>", postmode)) & output.Substring(FinalIndex, output.Length - FinalIndex)
 
                         'skip over green comments
@@ -716,7 +724,7 @@ Partial Public Class Main
                         ' string, and the whole pass stops there.
                         If LineEndIndex > -1 AndAlso (LinePrematureEndIndex = -1 Or LinePrematureEndIndex > LineEndIndex) Then
 
-                            output = output.Substring(0, Index) & (CheckPostMode("<FONT COLOR=#00AA00>", postmode)) & StripFonts(output.Substring(Index, LineEndIndex - Index)) & _
+                            output = output.Substring(0, Index) & (CheckPostMode("<FONT COLOR=#00AA00>", postmode)) & StripFonts(output.Substring(Index, LineEndIndex - Index), postmode) & _
                                     (CheckPostMode("</FONT>", postmode)) & output.Substring(LineEndIndex, output.Length - LineEndIndex)
 
                             'skip over green comments
@@ -745,10 +753,10 @@ Partial Public Class Main
 
                         ' A closing quote followed by "c" is a Char literal such as "x"c and stays
                         ' uncoloured.
-                        If output.Substring(StringEnd, 1) <> "c" Then
+                        If Mid(output, StringEnd + 1, 1) <> "c" Then
 
                             'colour string
-                            output = output.Substring(0, Index) & (CheckPostMode("<FONT COLOR=#bb0000>", postmode)) & StripFonts(output.Substring(Index, StringEnd - Index)) & _
+                            output = output.Substring(0, Index) & (CheckPostMode("<FONT COLOR=#bb0000>", postmode)) & StripFonts(output.Substring(Index, StringEnd - Index), postmode) & _
                                 (CheckPostMode("</FONT>", postmode)) & output.Substring(StringEnd, output.Length - StringEnd)
 
                             'search for another incase the developer wants to declare an ANSI string firstly
@@ -799,20 +807,22 @@ Partial Public Class Main
 
     ''' <summary>
     ''' Removes each FONT opening tag and its first closing tag, keeping the text between them. For
-    ''' example, "x &lt;FONT COLOR=#0000FF&gt;Dim&lt;/FONT&gt; y" becomes "x Dim y".
+    ''' example, "x &lt;FONT COLOR=#0000FF&gt;Dim&lt;/FONT&gt; y" becomes "x Dim y". In post mode
+    ''' the tags are [COLOR=...] and [/COLOR].
     ''' </summary>
-    Private Function StripFonts(ByVal txt As String) As String
+    Private Function StripFonts(ByVal txt As String, ByVal postmode As Boolean) As String
         'added to remove font tags while inside comments
 
         Dim index As Integer = 0
+        Dim closing As String = CheckPostMode("</FONT>", postmode)
         Do
-            index = txt.IndexOf("<FONT")
+            index = txt.IndexOf(If(postmode, "[COLOR", "<FONT"))
             If index > -1 Then
-                Dim endindex As Integer = txt.IndexOf("</FONT>", index)
+                Dim endindex As Integer = txt.IndexOf(closing, index)
                 If endindex > -1 Then
-                    Dim tagend As Integer = txt.IndexOf(">", index)
+                    Dim tagend As Integer = txt.IndexOf(CheckPostMode(">", postmode), index)
                     If tagend = -1 OrElse tagend >= endindex Then tagend = endindex - 1
-                    txt = Mid(txt, 1, index) & Mid(txt, tagend + 2, endindex - tagend - 1) & Mid(txt, endindex + 8, txt.Length - endindex - 7)
+                    txt = Mid(txt, 1, index) & Mid(txt, tagend + 2, endindex - tagend - 1) & Mid(txt, endindex + closing.Length + 1, txt.Length - endindex - closing.Length)
                 Else
                     Return txt
                 End If
@@ -934,6 +944,9 @@ Partial Public Class Main
         WriteFile(Application.StartupPath & "\temp.txt", html)
 
         IE.IsWebBrowserContextMenuEnabled = True
+
+        ' A whole page, modded or not (an error page), ends the wait in GetMembers.
+        If IE.ReadyState = WebBrowserReadyState.Complete Then wait4page = False
 
         'i know this is wrong, but im so tired none of my other ideas will work right.
         If Not (IE.Url.OriginalString.StartsWith("about:") OrElse IE.Url.OriginalString.EndsWith("reputation.php") OrElse _
@@ -1229,8 +1242,9 @@ Partial Public Class Main
         End If
 
         ' The smilie table goes just before the first StartFrom marker found after the ":)" smilie
-        ' link.
-        Dim Index As Integer = html.IndexOf(StartFrom, html.IndexOf("onclick=""smilie(':)')"))
+        ' link. A page without them (smilies turned off) gets no table.
+        Dim Index As Integer = html.IndexOf("onclick=""smilie(':)')")
+        If Index > -1 Then Index = html.IndexOf(StartFrom, Index)
 
         'build smilies
         Dim Output As String = "<TABLE><TR>"
@@ -1245,7 +1259,7 @@ Partial Public Class Main
         Output &= "</TR></TABLE>"
 
         'inject smilies into web page
-        IE.SetHTML(html.Substring(0, Index) & Output & html.Substring(Index, html.Length - Index))
+        If Index > -1 Then IE.SetHTML(html.Substring(0, Index) & Output & html.Substring(Index, html.Length - Index))
 
         'disable webbrowsers built-in context menu
         IE.IsWebBrowserContextMenuEnabled = False
@@ -1296,8 +1310,9 @@ Partial Public Class Main
         'get the logged in user's name
         Dim Index As Integer = html.IndexOf("<STRONG>Welcome, ")
         ' "<STRONG>Welcome, " is 17 characters, and the name runs to the next '.'. A name
-        ' containing a dot is cut at that dot.
-        Dim User As String = html.Substring(Index + 17, html.IndexOf(".", Index) - Index - 17)
+        ' containing a dot is cut at that dot. A logged-out page has no welcome and no name.
+        Dim User As String = ""
+        If Index > -1 Then User = html.Substring(Index + 17, html.IndexOf(".", Index) - Index - 17)
 
         'get thread ID
         Index = html.IndexOf("showthread.php?t=") + 17

@@ -40,15 +40,18 @@ Public Class Subscriptions
                 If Me.listThreads.GetItemChecked(I) Then
                     Pause = True
                     Slave.Navigate("http://vbforums.com/subscription.php?do=removesubscription&t=" & Me.IDs(I))
-                    ' DoEvents keeps messages flowing so the browser events can arrive.
-                    While Pause
+                    ' DoEvents keeps messages flowing so the browser events can arrive. With no
+                    ' event in 30 seconds the forum is taken as out of reach, and the rest stop.
+                    Dim Limit As Date = Now.AddSeconds(30)
+                    While Pause AndAlso Now < Limit
                         Application.DoEvents()
                         System.Threading.Thread.Sleep(5)
                     End While
+                    If Pause Then Exit For
                 End If
             Next
 
-            MessageBox.Show("Unsubscription Complete!", "Finished")
+            MessageBox.Show(If(Pause, "The forum did not answer; not all of these threads were unsubscribed.", "Unsubscription Complete!"), "Finished")
 
             Me.Close()
         End If

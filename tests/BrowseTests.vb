@@ -36,6 +36,9 @@ Public Class BrowseTests
         m.MenuItem3.PerformClick()
         Settle(m)
         Assert.That(loads = 3 AndAlso shown AndAlso Not m.PBar.Visible)
+        ' IE's progress -1 at the end of a load.
+        Invoke(m, "IE_ProgressChanged", m.IE, New WebBrowserProgressChangedEventArgs(-1, 100))
+        Assert.That(m.PBar.Value, [Is].EqualTo(100))
         Assert.That(File.ReadAllText(Path.Combine(Application.StartupPath, "temp.txt")), Does.Contain("<TR").And.Contain("Copyright Jupitermedia Corp."))
         m.btnHome1.PerformClick()
         m.btnStop.PerformClick()

@@ -21,6 +21,7 @@ Public Class DialogTests
         es.Button2.PerformClick()
         Assert.That(m.SmilieNames, [Is].EqualTo({"smile", "none"}))
         Assert.That(es.ListSmiles.Items.Cast(Of ListViewItem).Select(Function(i) i.Text), [Is].EqualTo({"smile", "none"}))
+        Assert.That(es.ListSmiles.Items.Cast(Of ListViewItem).Select(Function(i) i.ImageIndex), [Is].EqualTo({0, 1}))
         es.Button2.PerformClick()
         Assert.That(Seen.Single(), [Is].EqualTo("nothing to do.|No Smlie selected to be deleted."))
         es.Button3.PerformClick()

@@ -31,6 +31,11 @@ Public Class ForumTests
         m.MenuItem9.PerformClick()
         Assert.That(Seen.Where(Function(s) s.StartsWith("Really Update?|WARNING")).Count(), [Is].EqualTo(2))
         Assert.That(Items(m.MenuForums).Count(Function(i) i.Checked) = 8 AndAlso Items(m.MenuForums2).Count(Function(i) i.Checked) = 6)
+        ' An index page whose last forumdisplay.php link is a forum's.
+        Dim page As String = IO.Path.Combine(IO.Path.GetTempPath(), "index.html")
+        IO.File.WriteAllText(page, "<a href=""forumdisplay.php?s=1&amp;f=5""><strong>Five</strong></a>")
+        Dim read = Task.Run(Function() CType(Invoke(m, "GetForums", New Uri(page).AbsoluteUri), ArrayList))
+        Assert.That(read.Wait(10000) AndAlso read.Result.Count = 1)
         Finish(m)
     End Sub
 
@@ -45,6 +50,8 @@ Public Class ForumTests
         Assert.That(CDate(Field(Field(m, "VBMembers"), "DateUpdated")), [Is].GreaterThan(before))
         Assert.That(CType(Field(Field(m, "CGMembers"), "UserName"), String())(89), [Is].Not.Null)
         Assert.That(m.IE.Url.OriginalString, [Is].EqualTo("http://codeguru.com/forum/"))
+        ' A member list that comes as an error page, without the forum's footer, is read and left.
+        Within(10, m, "wait4page", Sub() Invoke(m, "GetMembers", "http://vbforums.com/none"))
         Finish(m)
     End Sub
 
@@ -57,6 +64,11 @@ Public Class ForumTests
         Assert.That(html, Does.Contain("<B>VBForums #").And.Contain("gem1.bmp").And.Contain("value=""Thread Tools"""))
         ' A thanks button on the two posts of others, none on the member's own.
         Assert.That(html.Split({"about:vbforums.com:thanks:"}, StringSplitOptions.None).Length, [Is].EqualTo(3))
+        ' The same page for a member who is logged out: no welcome.
+        m.IE.SetTitle("")
+        m.IE.Document.Body.InnerHtml = IO.File.ReadAllText(IO.Path.Combine(Application.StartupPath, "temp.txt")).Replace("Welcome, ", "")
+        m.MenuItem13.PerformClick()
+        Assert.That(m.IE.GetHTML, Does.Contain("<B>VBForums #"))
         m.menuSmart.PerformClick()
         Go(m, Thread)
         Assert.That(m.IE.GetHTML, Does.Not.Contain("<FONT COLOR=#0000FF>"))
@@ -101,6 +113,11 @@ Public Class ForumTests
         Assert.That(table, Does.Contain("title=""smile5""").And.Contain("</TR></TABLE></FIELDSET>"))
         Go(m, "http://codeguru.com/forum/newreply.php?do=newreply&t=382977")
         Assert.That(m.IE.GetHTML, Does.Contain("</TR></TABLE><TD>&nbsp;</TD>"))
+        ' A reply page with smilies turned off has no smilie box, and gets no table.
+        m.IE.SetTitle("")
+        m.IE.Document.Body.InnerHtml = "<FORM name=vbform><TEXTAREA name=message></TEXTAREA></FORM>"
+        m.MenuItem13.PerformClick()
+        Assert.That(m.IE.GetHTML, Does.Not.Contain("<TABLE>"))
         Finish(m)
     End Sub
 
@@ -108,6 +125,16 @@ Public Class ForumTests
         Dim m As Main = Later("Yes", "OK")
         Go(m, "http://vbforums.com/subscription.php")
         Dim s As Subscriptions = Application.OpenForms.OfType(Of Subscriptions).Single()
+        ' With no answer from the network the dialog gives up and says so.
+        Dim proxy As Net.IWebProxy = Net.WebRequest.DefaultWebProxy
+        Net.WebRequest.DefaultWebProxy = New Net.WebProxy("http://127.0.0.1:9")
+        s.listThreads.SetItemChecked(0, True)
+        Within(45, s, "Pause", AddressOf s.btnDoIt.PerformClick)
+        Net.WebRequest.DefaultWebProxy = proxy
+        Assert.That(s.IsDisposed AndAlso Seen.Last() = "Finished|The forum did not answer; not all of these threads were unsubscribed.")
+        Answer("Yes", "OK")
+        Go(m, "http://vbforums.com/subscription.php")
+        s = Application.OpenForms.OfType(Of Subscriptions).Single()
         Assert.That(s.listThreads.Items.Cast(Of String), [Is].EqualTo({"Read a whole text file into a string", "Split a comma separated line", "Count the words in a string"}))
         s.Button1.PerformClick()
         s.btnDoIt.PerformClick()

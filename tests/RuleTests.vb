@@ -31,6 +31,8 @@ Public Class RuleTests
         ' A Char literal stays plain; a quote closed before the line's end is no comment.
         Assert.That(Post("x = "",""c"), [Is].EqualTo("x = "",""c"))
         Assert.That(Post("x = 'a' ' note" & vbCrLf), [Is].EqualTo("x = 'a' ' note" & vbCrLf))
+        ' A keyword inside a string or a comment keeps only their colour.
+        Assert.That(Post("x = ""a If b"" ' If so" & vbCrLf), [Is].EqualTo("x = [COLOR=#bb0000]""a If b""[/COLOR] [COLOR=#00AA00]' If so[/COLOR]" & vbCrLf))
     End Sub
 
     <Test()> Public Sub SmartCodeInAPageKeepsTheBlocksTagsOnWhite()

@@ -64,6 +64,16 @@ Public Class StartTests
         m = Start("Yes", "OK", "No")
         Assert.That(Seen(0), Does.StartWith("Update Memberlist|User Reputation Cache is 14 Days old"))
         Assert.That(CDate(Field(Field(m, "VBMembers"), "DateUpdated")), [Is].EqualTo(Now).Within(1).Minutes)
+        ' The same start with a forum hidden, where the default-browser check after the update fails
+        ' (no HKCR\http): the error is shown and the saved forums are kept.
+        m.MenuForums.MenuItems(1).PerformClick()
+        SetField(m, "VBMembers", cache)
+        m.SaveStuff()
+        Microsoft.Win32.Registry.ClassesRoot.DeleteSubKeyTree("http")
+        Answer("Yes", "OK", "OK")
+        Invoke(m, "Main_Load", m, EventArgs.Empty)
+        Assert.That(Seen.Where(Function(x) x.StartsWith("Download Forums|")), [Is].Empty)
+        Assert.That(m.MenuForums.MenuItems(1).Checked, [Is].False)
         Finish(m)
     End Sub
 
@@ -90,7 +100,7 @@ Public Class StartTests
         Invoke(m, "CheckDefaultBrowser")
         Dim shell As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.OpenSubKey("http\shell")
         Assert.That(shell.GetValue(""), [Is].EqualTo("openVBFW"))
-        Assert.That(shell.OpenSubKey("OpenVBFW\command").GetValue(""), [Is].EqualTo(Application.ExecutablePath & " %1"))
+        Assert.That(shell.OpenSubKey("OpenVBFW\command").GetValue(""), [Is].EqualTo("""" & Application.ExecutablePath & """ %1"))
         Invoke(m, "CheckDefaultBrowser")
         Assert.That(Seen.Single(), Does.StartWith("Default Browsers|"))
         Finish(m)

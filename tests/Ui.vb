@@ -56,6 +56,19 @@ Public Module Ui
         Pump(Function() Not m.IE.IsBusy)
     End Sub
 
+    ''' <summary>Runs work, which waits on a flag of o's; a wait past the given seconds is ended by
+    ''' clearing the flag, and fails.</summary>
+    Public Sub Within(ByVal seconds As Integer, ByVal o As Object, ByVal flag As String, ByVal work As Action)
+        Dim stuck As Boolean, guard As New Timer With {.Interval = seconds * 1000, .Enabled = True}
+        AddHandler guard.Tick, Sub()
+                                   stuck = True
+                                   SetField(o, flag, False)
+                               End Sub
+        work()
+        guard.Dispose()
+        Assert.That(stuck, [Is].False, "waited past " & seconds & " s")
+    End Sub
+
     ''' <summary>Starts the program as My.MyApplication does, answering its message boxes.</summary>
     Public Function Start(ByVal ParamArray buttons() As String) As Main
         Seen.Clear()

@@ -1,6 +1,7 @@
 ' Stand-in for IE's ActiveX interop (AxSHDocVw.AxWebBrowser), which needs COM and IE: a hidden
 ' control that really requests the URL it is sent to, through WebClient so the http_proxy setting
-' applies, and raises ProgressChange once the request has gone out. It renders nothing.
+' applies, and raises ProgressChange once the request has gone out. A request that gets no answer
+' at all raises nothing, as IE with no network. It renders nothing.
 Imports System.ComponentModel
 Imports System.Windows.Forms
 
@@ -13,7 +14,12 @@ Public Class AxWebBrowser
     Public Property OcxState As AxHost.State
 
     Public Sub Navigate(ByVal URL As String)
-        Dim page As Byte() = New Net.WebClient().DownloadData(URL)
+        Dim page As Byte()
+        Try
+            page = New Net.WebClient().DownloadData(URL)
+        Catch e As Net.WebException When e.Response Is Nothing
+            Return
+        End Try
         RaiseEvent ProgressChange(Me, New DWebBrowserEvents2_ProgressChangeEvent(page.Length, page.Length))
     End Sub
 
