@@ -625,7 +625,7 @@ Partial Public Class Main
             End If
 
             'create a splits between words
-            Dim chrSplits As Char() = {" "c, "("c, ")"c, "."c, ","c, ";"c, "{"c, "}"c, "["c, "]"c, Chr(10), Chr(13)}
+            Dim chrSplits As Char() = {" "c, "("c, ")"c, "."c, ","c, ";"c, "{"c, "}"c, "["c, "]"c, ControlChars.Lf, ControlChars.Cr}
 
             'split the html into words
             Dim words() As String = output.Split(chrSplits)
@@ -691,14 +691,14 @@ Partial Public Class Main
                 Index = output.IndexOf("//", Index + 1)
                 If Index > -1 Then
 
-                    Dim FinalIndex As Integer = output.IndexOf(Chr(13) & Chr(10), Index)
+                    Dim FinalIndex As Integer = output.IndexOf(vbCrLf, Index)
                     If FinalIndex > -1 Then
                         colorTextGreen = True
                         output = output.Substring(0, Index) & (CheckPostMode("<FONT COLOR=#00AA00>", postmode)) & StripFonts(output.Substring(Index, FinalIndex - Index), postmode) & _
                            (CheckPostMode("</FONT>", postmode)) & output.Substring(FinalIndex, output.Length - FinalIndex)
 
                         'skip over green comments
-                        Index = output.IndexOf(Chr(13) & Chr(10), Index)
+                        Index = output.IndexOf(vbCrLf, Index)
                         If Index >= output.Length Then Exit Do
 
                     Else
@@ -717,7 +717,7 @@ Partial Public Class Main
                     Index = output.IndexOf("'", Index + 1)
                     If Index > -1 Then
 
-                        Dim LineEndIndex As Integer = output.IndexOf(Chr(13) & Chr(10), Index)
+                        Dim LineEndIndex As Integer = output.IndexOf(vbCrLf, Index)
                         Dim LinePrematureEndIndex As Integer = output.IndexOf("'"c, Index + 2)
 
                         ' Another apostrophe before the line end makes this look like a char or
@@ -728,7 +728,7 @@ Partial Public Class Main
                                     (CheckPostMode("</FONT>", postmode)) & output.Substring(LineEndIndex, output.Length - LineEndIndex)
 
                             'skip over green comments
-                            Index = output.IndexOf(Chr(13) & Chr(10), Index)
+                            Index = output.IndexOf(vbCrLf, Index)
                             If Index >= output.Length Then Exit Do
 
                         Else
