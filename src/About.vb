@@ -15,7 +15,7 @@ Public Class About
     Private Sub About_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         ' Replaces the designer placeholder with the application's product version when the form
         ' loads.
-        lblVersion.Text = "Version " + Application.ProductVersion.ToString
+        lblVersion.Text = "Version " + Application.ProductVersion
     End Sub
 
     Private Sub LinkLabel1_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked

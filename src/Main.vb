@@ -654,10 +654,10 @@ Partial Public Class Main
                         ' A keyword is coloured only when the characters on both sides are split
                         ' characters or the text ends. This keeps keywords inside names such as
                         ' "inset" plain.
-                        If CurrentIndex = 0 OrElse Array.IndexOf(chrSplits, output.Substring(CurrentIndex - 1, 1).ToCharArray()(0)) > -1 Then
+                        If CurrentIndex = 0 OrElse Array.IndexOf(chrSplits, output.Chars(CurrentIndex - 1)) > -1 Then
                             'satisfied with {space}{word}
 
-                            If CurrentIndex + word.Length >= output.Length - 1 OrElse Array.IndexOf(chrSplits, output.Substring(CurrentIndex + word.Length, 1).ToCharArray()(0)) > -1 Then
+                            If CurrentIndex + word.Length >= output.Length - 1 OrElse Array.IndexOf(chrSplits, output.Chars(CurrentIndex + word.Length)) > -1 Then
                                 'satisfied with {word}{space}
 
                                 output = Mid(output, 1, CurrentIndex) & (CheckPostMode("<FONT COLOR=#0000FF>", postmode)) & _
@@ -683,7 +683,7 @@ Partial Public Class Main
             Next
 
             'parse for comments '// ''
-            Dim colorTextGreen As New Boolean
+            Dim colorTextGreen As Boolean
             Index = -1
             Do
                 ' A // comment runs to CRLF and is coloured green. StripFonts drops any keyword
@@ -1251,8 +1251,8 @@ Partial Public Class Main
         For i As Integer = 0 To Smilies.Count - 1
             ' Smilies and SmilieNames are parallel lists, so index i must refer to the same smilie
             ' in both.
-            Output &= "<TD><A onclick=""smilie('[IMG]" & CStr(Smilies(i)) & "[/IMG]'); return false;"" href=""#""><IMG title=""" & _
-                CStr(SmilieNames(i)) & """ alt=""" & CStr(SmilieNames(i)) & """ src=""" & CStr(Smilies(i)) & """ border=0></A></TD>"
+            Output &= "<TD><A onclick=""smilie('[IMG]" & Smilies(i) & "[/IMG]'); return false;"" href=""#""><IMG title=""" & _
+                SmilieNames(i) & """ alt=""" & SmilieNames(i) & """ src=""" & Smilies(i) & """ border=0></A></TD>"
             ' Four smilies per row. A count that is a multiple of 4 leaves an empty last row.
             If (i + 1) Mod 4 = 0 Then Output &= "</TR><TR>"
         Next
@@ -1618,7 +1618,7 @@ Partial Public Class Main
     Private Sub MODThanks()
         'modpage to send Thanks from About:blank addy
 
-        Dim Command() As String = IE.Url.OriginalString.Split(CChar(":"))
+        Dim Command() As String = IE.Url.OriginalString.Split(":"c)
 
         ' Chooses the site the reputation form posts to.
         Dim vbForums As Boolean = (Command(1) = "vbforums.com")

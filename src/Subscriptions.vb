@@ -27,7 +27,7 @@ Public Class Subscriptions
     End Sub
 
     Private Sub btnDoIt_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnDoIt.Click
-        If MessageBox.Show("Really Unsubscribe these " & CType(Me.listThreads.CheckedIndices.Count, String) & " threads?", "Really?", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
+        If MessageBox.Show("Really Unsubscribe these " & Me.listThreads.CheckedIndices.Count & " threads?", "Really?", MessageBoxButtons.YesNo) = Windows.Forms.DialogResult.Yes Then
             ' Controls are disabled because DoEvents would otherwise let clicks start a second
             ' run.
             listThreads.Enabled = False
