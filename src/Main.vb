@@ -1621,7 +1621,7 @@ Partial Public Class Main
         Dim Command() As String = IE.Url.OriginalString.Split(":"c)
 
         ' Chooses the site the reputation form posts to.
-        Dim vbForums As Boolean = (Command(1) = "vbforums.com")
+        Dim VB As Boolean = (Command(1) = "vbforums.com")
 
         ' A user name holding a colon shifts the key out of Command(6), so the key check fails and
         ' nothing is sent.
@@ -1640,7 +1640,7 @@ Partial Public Class Main
                 "<input type=""submit"" value=""If Nothing Appears to Happen, Click Me!"">" & _
                 "</form>"
 
-            If vbForums Then
+            If VB Then
                 'Format link
                 link = Replace(link, "[SITE]", "http://www.vbforums.com/")
             Else
