@@ -1,9 +1,9 @@
 Imports System.IO
 
-''' <summary>J6, J7, J17 and J20: browsing, print, Refresh 2 and exit, through the window's own controls.</summary>
+''' <summary>Browsing, print, Refresh 2 and exit, through the window's own controls.</summary>
 Public Class BrowseTests
 
-    <Test()> Public Sub J06_AddressBarTitleAndHistory()
+    <Test()> Public Sub AddressBarTitleAndHistory()
         Dim m As Main = Later()
         m.txtAddress.Text = Thread
         Invoke(m, "txtAddress_KeyDown", m.txtAddress, New KeyEventArgs(Keys.Enter))
@@ -23,7 +23,7 @@ Public Class BrowseTests
         Finish(m)
     End Sub
 
-    <Test()> Public Sub J06_HomeButtonsRefreshStopProgressAndTempFile()
+    <Test()> Public Sub HomeButtonsRefreshStopProgressAndTempFile()
         Dim m As Main = Later()
         Dim loads As Integer, shown As Boolean
         AddHandler m.IE.DocumentCompleted, Sub() loads += 1
@@ -48,14 +48,14 @@ Public Class BrowseTests
         Finish(m)
     End Sub
 
-    <Test()> Public Sub J07_PrintSaysWhenItCannot()
+    <Test()> Public Sub PrintSaysWhenItCannot()
         Dim m As Main = Later()
         m.btnPrint.PerformClick()
         Assert.That(Seen, [Is].EqualTo({"Error|No Document to Print"}))
         Finish(m)
     End Sub
 
-    <Test()> Public Sub J17_Refresh2AppliesTheModsAgain()
+    <Test()> Public Sub Refresh2AppliesTheModsAgain()
         Dim m As Main = Later()
         Go(m, "http://vbforums.com/subscription.php")
         Application.OpenForms.OfType(Of Subscriptions).Single().Button3.PerformClick()
@@ -65,7 +65,7 @@ Public Class BrowseTests
         Finish(m)
     End Sub
 
-    <Test()> Public Sub J20_ExitAsksAndYesSaves()
+    <Test()> Public Sub ExitAsksAndYesSaves()
         Dim m As Main = Later("No")
         m.menuSmart.PerformClick()
         m.MenuItem6.PerformClick()

@@ -1,7 +1,7 @@
-''' <summary>J15, J18 and J19: the Custom Smilies and About dialogs and the page's own menu.</summary>
+''' <summary>The Custom Smilies and About dialogs and the page's own menu.</summary>
 Public Class DialogTests
 
-    <Test()> Public Sub J15_CustomSmiliesListAddSaveAndDelete()
+    <Test()> Public Sub CustomSmiliesListAddSaveAndDelete()
         Dim m As Main = Later("OK")
         m.Smilies.Add("http://vbforums.com/images/smilies/smile.gif")
         m.SmilieNames.Add("smile")
@@ -29,7 +29,7 @@ Public Class DialogTests
         Finish(m)
     End Sub
 
-    <Test()> Public Sub J18_PasteCodeColoursTheClipboardAsBBCode()
+    <Test()> Public Sub PasteCodeColoursTheClipboardAsBBCode()
         Dim m As Main = Later()
         Clipboard.SetText("Dim s As String = ""x"" ' note" & vbCrLf)
         ' Mono's ExecCommand throws where IE would paste; what the program put on the clipboard for it:
@@ -42,7 +42,7 @@ Public Class DialogTests
         Finish(m)
     End Sub
 
-    <Test()> Public Sub J19_AboutShowsTheVersionAndOpensTheAuthorsProfile()
+    <Test()> Public Sub AboutShowsTheVersionAndOpensTheAuthorsProfile()
         Dim m As Main = Later()
         m.MenuItem12.PerformClick()
         Dim ab As About = Application.OpenForms.OfType(Of About).Single()

@@ -1,11 +1,11 @@
-''' <summary>J8 to J14 and J16: what the program does with the forums' pages, against the forum stand-in.</summary>
+''' <summary>What the program does with the forums' pages, against the forum stand-in.</summary>
 Public Class ForumTests
 
     Private Shared Function Items(ByVal menu As MenuItem) As IEnumerable(Of MenuItem)
         Return menu.MenuItems.Cast(Of MenuItem)()
     End Function
 
-    <Test()> Public Sub J08_HiddenForumsAreCutFromEachIndexAndSaved()
+    <Test()> Public Sub HiddenForumsAreCutFromEachIndexAndSaved()
         Dim m As Main = Later()
         m.MenuForums.MenuItems(1).PerformClick()
         Go(m, "http://vbforums.com/")
@@ -23,7 +23,7 @@ Public Class ForumTests
         Finish(m)
     End Sub
 
-    <Test()> Public Sub J09_PerformUpdateRereadsEachForumList()
+    <Test()> Public Sub PerformUpdateRereadsEachForumList()
         Dim m As Main = Later("Yes", "OK", "Yes", "OK")
         m.MenuForums.MenuItems(0).PerformClick()
         m.MenuForums2.MenuItems(0).PerformClick()
@@ -39,7 +39,7 @@ Public Class ForumTests
         Finish(m)
     End Sub
 
-    <Test()> Public Sub J10_J16_CacheUpdateReturnsToTheDefaultPage()
+    <Test()> Public Sub CacheUpdateReturnsToTheDefaultPage()
         Dim m As Main = Later("Yes", "OK", "No")
         m.DefaultCG.PerformClick()
         Assert.That(m.DefaultVB.Checked, [Is].False)
@@ -55,7 +55,7 @@ Public Class ForumTests
         Finish(m)
     End Sub
 
-    <Test()> Public Sub J11_VBForumsThreadIsColouredRankedAndThanked()
+    <Test()> Public Sub VBForumsThreadIsColouredRankedAndThanked()
         Dim m As Main = Later()
         Go(m, Thread)
         Dim html As String = m.IE.GetHTML
@@ -75,7 +75,7 @@ Public Class ForumTests
         Finish(m)
     End Sub
 
-    <Test()> Public Sub J11_CodeGuruThreadIsRankedWithoutThanks()
+    <Test()> Public Sub CodeGuruThreadIsRankedWithoutThanks()
         Dim m As Main = Later()
         Go(m, "http://codeguru.com/forum/showthread.php?t=382977")
         Dim html As String = m.IE.GetHTML
@@ -84,7 +84,7 @@ Public Class ForumTests
         Finish(m)
     End Sub
 
-    <Test()> Public Sub J12_ThanksLinkOfThisRunLeadsToTheReplyFormOnce()
+    <Test()> Public Sub ThanksLinkOfThisRunLeadsToTheReplyFormOnce()
         Dim m As Main = Later()
         Dim link As String = "about:vbforums.com:thanks:2501138:TurboHornet:405872:"
         Go(m, link & "0123456789ABCDEF0123456789ABCDEF")
@@ -100,7 +100,7 @@ Public Class ForumTests
         Finish(m)
     End Sub
 
-    <Test()> Public Sub J13_ReplyPagesGetTheSmilieTableFourToARow()
+    <Test()> Public Sub ReplyPagesGetTheSmilieTableFourToARow()
         Dim m As Main = Later()
         For i As Integer = 1 To 5
             m.Smilies.Add("http://vbforums.com/images/smilies/smile.gif")
@@ -121,7 +121,7 @@ Public Class ForumTests
         Finish(m)
     End Sub
 
-    <Test()> Public Sub J14_SubscriptionsDialogUnsubscribesTheChecked()
+    <Test()> Public Sub SubscriptionsDialogUnsubscribesTheChecked()
         Dim m As Main = Later("Yes", "OK")
         Go(m, "http://vbforums.com/subscription.php")
         Dim s As Subscriptions = Application.OpenForms.OfType(Of Subscriptions).Single()

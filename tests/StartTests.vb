@@ -1,16 +1,16 @@
 Imports System.IO
 
-''' <summary>J1 to J5: the start, the first and later runs, a URL on the command line, the default browser.</summary>
+''' <summary>The start, the first and later runs, a URL on the command line, the default browser.</summary>
 Public Class StartTests
 
-    <Test()> Public Sub J01_StartOpensTheWindowWithItsMenus()
+    <Test()> Public Sub StartOpensTheWindowWithItsMenus()
         Dim m As Main = Later()
         Assert.That(m.Visible AndAlso m.IE.Visible AndAlso m.txtAddress.Visible AndAlso m.btnHome1.Visible)
         Assert.That(m.Menu.MenuItems.Cast(Of MenuItem).Select(Function(i) i.Text), [Is].EqualTo({"File", "View", "VBForums", "CodeGuru", "Help"}))
         Finish(m)
     End Sub
 
-    <Test()> Public Sub J02_FirstRunDownloadsBothForumsAndSaves()
+    <Test()> Public Sub FirstRunDownloadsBothForumsAndSaves()
         Dim m As Main = FirstRun()
         Assert.That(Seen.Select(Function(s) s.Substring(0, 12)), [Is].EqualTo({"Download For", "|Downlaod co", "Default Brow"}))
         ' The forums of each forum, section headings left out, then Toggle ALL.
@@ -28,14 +28,14 @@ Public Class StartTests
         Finish(m)
     End Sub
 
-    <Test()> Public Sub J02_CancelOnFirstRunEnds()
+    <Test()> Public Sub CancelOnFirstRunEnds()
         File.Delete(SaveDat)
         Dim p As Process = Child("")
         Click("Cancel")
         Assert.That(p.WaitForExit(30000) AndAlso Not File.Exists(SaveDat))
     End Sub
 
-    <Test()> Public Sub J03_LaterRunRestoresWhatWasSaved()
+    <Test()> Public Sub LaterRunRestoresWhatWasSaved()
         Dim m As Main = Later()
         m.menuSmart.PerformClick()
         m.DefaultCG.PerformClick()
@@ -54,7 +54,7 @@ Public Class StartTests
         Finish(m)
     End Sub
 
-    <Test()> Public Sub J03_OldReputationCacheOffersTheDownload()
+    <Test()> Public Sub OldReputationCacheOffersTheDownload()
         Dim m As Main = Later()
         ' Typed ValueType, so that the boxed cache is changed, not a copy of it.
         Dim cache As ValueType = CType(Field(m, "VBMembers"), ValueType)
@@ -77,14 +77,14 @@ Public Class StartTests
         Finish(m)
     End Sub
 
-    <Test()> Public Sub J04_OtherUrlGoesToExplorerAndEnds()
+    <Test()> Public Sub OtherUrlGoesToExplorerAndEnds()
         Saved()
         Dim p As Process = Child("http://example.com/a%20page")
         Assert.That(p.WaitForExit(60000))
         Assert.That(p.StandardOutput.ReadToEnd(), Does.Contain("Explorer: asked to open http://example.com/a%20page"))
     End Sub
 
-    <Test()> Public Sub J04_ForumUrlOpensInTheWindow()
+    <Test()> Public Sub ForumUrlOpensInTheWindow()
         Saved()
         Dim temp As String = Path.Combine(Application.StartupPath, "temp.txt")
         File.Delete(temp)
@@ -94,7 +94,7 @@ Public Class StartTests
         p.Kill()
     End Sub
 
-    <Test()> Public Sub J05_YesMakesThisTheDefaultBrowserOnce()
+    <Test()> Public Sub YesMakesThisTheDefaultBrowserOnce()
         Dim m As Main = Later()
         Answer("Yes")
         Invoke(m, "CheckDefaultBrowser")
